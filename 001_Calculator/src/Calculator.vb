@@ -1,0 +1,4 @@
+Partial Public Class Calculator
+    Implements CalculationLib.ICalculator
+
+End Class
