@@ -117,6 +117,7 @@ Public Class ResultsTree
                     End If
                 End If
             End While
+            sr.Close()
         End If
         Return resultsTree
     End Function
